@@ -31,7 +31,9 @@ Public Class Form1
       groupingStyles1.BackColor = Color.LightGray
       groupingStyles1.ForeColor = Color.Black
 
-      For r As Integer = grid.Rows.Fixed To grid.Rows.Count - 1
+      ' The row count is read on every pass, since each inserted node adds a row.
+      Dim r As Integer = grid.Rows.Fixed
+      Do While r < grid.Rows.Count
          ' Rows that are nodes from earlier GroupBy calls are skipped, so each pass compares only
          ' data rows.
          If Not grid.Rows(r).IsNode Then
@@ -51,8 +53,8 @@ Public Class Form1
                lastValue = currentValue
             End If
          End If
-
-      Next
+         r += 1
+      Loop
 
       grid.AutoSizeCols()
 
