@@ -20,16 +20,16 @@ Public Class Form1
 
    Private Sub GroupBy(ByVal grid As C1FlexGrid, ByVal columnName As String, ByVal level As Integer)
       Dim lastValue As Object = Nothing
-      Dim groupingStyles0 As CellStyle = grid.Styles.Add("Group0")
+      Dim groupStyle0 As CellStyle = grid.Styles.Add("Group0")
 
-      groupingStyles0.BackColor = Color.Gray
-      groupingStyles0.ForeColor = Color.White
-      groupingStyles0.Font = New Font(grid.Font, FontStyle.Bold)
+      groupStyle0.BackColor = Color.Gray
+      groupStyle0.ForeColor = Color.White
+      groupStyle0.Font = New Font(grid.Font, FontStyle.Bold)
 
-      Dim groupingStyles1 As CellStyle = grid.Styles.Add("Group1")
+      Dim groupStyle1 As CellStyle = grid.Styles.Add("Group1")
 
-      groupingStyles1.BackColor = Color.LightGray
-      groupingStyles1.ForeColor = Color.Black
+      groupStyle1.BackColor = Color.LightGray
+      groupStyle1.ForeColor = Color.Black
 
       ' The row count is read on every pass, since each inserted node adds a row.
       Dim r As Integer = grid.Rows.Fixed
@@ -44,9 +44,9 @@ Public Class Form1
                grid.Rows.InsertNode(r, level)
                ' Level 2 headers keep the default style.
                If level = 0 Then
-                  grid.Rows(r).Style = groupingStyles0
+                  grid.Rows(r).Style = groupStyle0
                ElseIf level = 1 Then
-                  grid.Rows(r).Style = groupingStyles1
+                  grid.Rows(r).Style = groupStyle1
                End If
                grid(r, grid.Cols.Fixed) = currentValue
 
